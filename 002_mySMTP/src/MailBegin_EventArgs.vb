@@ -1,0 +1,23 @@
+' Receive-side event data for the start of a message: it adds a local file path to the shared
+' receive fields. Unlike the other fields, LocalFile has a setter, so code holding the object can
+' change the path.
+Public Class MailBegin_EventArgs
+    Inherits Comm_Rcv_Session_EventArgs
+
+
+    Private m_LocalFile As String
+
+    Public Property LocalFile() As String
+        Get
+            Return m_LocalFile
+        End Get
+        Set(ByVal Value As String)
+            m_LocalFile = Value
+        End Set
+    End Property
+
+    Public Sub New(ByVal SessionId As String, ByVal ConnectedIP As String, ByVal MailFrom As String, ByVal MailTo() As String, ByVal LocalFile As String)
+        MyBase.New(SessionId, ConnectedIP, MailFrom, MailTo)
+        m_LocalFile = LocalFile
+    End Sub
+End Class
