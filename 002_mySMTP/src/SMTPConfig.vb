@@ -73,7 +73,7 @@ Public Class SMTPConfig
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>Input can be relative or absolute path name.</remarks>
-    Public Property RemoteQueue(Optional ByVal Smart As Boolean = True) As String
+    Default Public Property RemoteQueue(ByVal Smart As Boolean) As String
         Get
             If IO.Path.IsPathRooted(Me.m_RemoteQueue) Then
                 Return Me.m_RemoteQueue
@@ -289,8 +289,8 @@ Public Class SMTPConfig
                 Me.SaveConfig()
             End If
 
-            If Not IO.Directory.Exists(Me.RemoteQueue()) Then
-                IO.Directory.CreateDirectory(Me.RemoteQueue())
+            If Not IO.Directory.Exists(Me.RemoteQueue(True)) Then
+                IO.Directory.CreateDirectory(Me.RemoteQueue(True))
             End If
 
             If Not IO.Directory.Exists(Me.RetryQueue()) Then
@@ -411,6 +411,7 @@ Public Class SMTPConfig
         newEle.InnerText = Me.m_AppConfig.PromptOnQueueMessagesDelete.ToString
         appEle.AppendChild(newEle)
 
+        IO.Directory.CreateDirectory(Me.BasePath & "\Data")
         m_doc.Save(Me.BasePath & "\Data\Config.Xml")
 
     End Sub

@@ -79,7 +79,7 @@ Public Class SMTP_Server
 		AddHandler m_Config.ConfigMessageEvent, AddressOf OnConfigMessage
 		m_MXCache = New MXCache()
 		m_RetryQueue = New Queue(m_Config.RetryQueue(True), QUEUE_ENUM.RETRY_QUEUE)
-		m_RemoteQueue = New Queue(m_Config.ClientQueue(True), QUEUE_ENUM.REMOTE_QUEUE)
+		m_RemoteQueue = New Queue(m_Config.RemoteQueue(True), QUEUE_ENUM.REMOTE_QUEUE)
 		m_BadQueue = New Queue(m_Config.BadQueue(True), QUEUE_ENUM.BAD_QUEUE)
 		' All three queues report length changes through one handler, which passes the
 		' original sender through unchanged.
@@ -264,16 +264,16 @@ Public Class SMTP_Server
 				' RunClient renames a file to .inp when it takes it for sending; any .inp
 				' still present at start is renamed back to .eml, replacing an .eml of the
 				' same base name.
-				Dim finp() As String = Directory.GetFiles(m_Config.ClientQueue(True), "*.inp")
+				Dim finp() As String = Directory.GetFiles(m_Config.RemoteQueue(True), "*.inp")
 				For Each fl In finp
-					Dim chg As String = Path.Combine(m_Config.ClientQueue(True), Path.GetFileNameWithoutExtension(fl) & ".eml")
+					Dim chg As String = Path.Combine(m_Config.RemoteQueue(True), Path.GetFileNameWithoutExtension(fl) & ".eml")
 					If File.Exists(chg) Then
 						File.Delete(chg)
 					End If
 					File.Move(fl, chg)
 				Next
 				' Every .inmsg file in the client queue is deleted outright at each start.
-				Dim fla() As String = Directory.GetFiles(m_Config.ClientQueue(True), "*.inmsg")
+				Dim fla() As String = Directory.GetFiles(m_Config.RemoteQueue(True), "*.inmsg")
 				For Each fl In fla
 					File.Delete(fl)
 				Next
@@ -421,6 +421,7 @@ Public Class SMTP_Server
 					' All handlers are attached before the session thread starts, so no event
 					' it raises is missed.
 					AddHandler session.ValidateIPAddressEvent, AddressOf OnValidate_IpAddress
+					AddHandler session.ValidateUserEvent, AddressOf onValidate_User
 					AddHandler session.ValidateMailFromEvent, AddressOf onValidate_From
 					AddHandler session.ValidateMailToEvent, AddressOf onValidate_To
 					AddHandler session.NewMailEvent, AddressOf onNewMail
@@ -473,8 +474,8 @@ Public Class SMTP_Server
 					' The file is renamed to .inp before its session is created, and the
 					' session receives the new path.
 					Dim newf As String = Path.GetFileNameWithoutExtension(fily) + ".inp"
-					File.Move(Path.Combine(m_Config.ClientQueue(True), fily), Path.Combine(m_Config.ClientQueue(True), newf))
-					Dim tSess As New Client_Session(Me, Path.Combine(m_Config.ClientQueue(True), newf))
+					File.Move(Path.Combine(m_Config.RemoteQueue(True), fily), Path.Combine(m_Config.RemoteQueue(True), newf))
+					Dim tSess As New Client_Session(Me, Path.Combine(m_Config.RemoteQueue(True), newf))
 					Dim cs As New ThreadStart(AddressOf tSess.StartProcessing)
 
 					Dim myThread As New Thread(cs)
@@ -683,6 +684,9 @@ Public Class SMTP_Server
 	''' <param name="sender">The object that initiates this event</param>
 	''' <param name="e">ValidateMailFrom_EventArgs which contains all event parameters</param>
 	''' <remarks>e.Success = true will allow mail to processed, e.Success = false denies the mail.</remarks>
+	Protected Sub onValidate_User(ByVal sender As Object, ByVal e As ValidateUser_EventArgs)
+		RaiseEvent ValidateUserEvent(Me, e)
+	End Sub
 	Protected Sub onValidate_From(ByVal sender As Object, ByVal e As ValidateMailFrom_EventArgs)
 		RaiseEvent ValidateMailFromEvent(Me, e)
 	End Sub

@@ -22,7 +22,7 @@ Public Class ValidateUser_EventArgs
         End Get
     End Property
 
-    Public ReadOnly Property Password() As StringAlignment
+    Public ReadOnly Property Password() As String
         Get
             Return m_Password
         End Get

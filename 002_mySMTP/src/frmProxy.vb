@@ -207,7 +207,7 @@ Public Class frmProxy
     End Sub
 
 
-    Private Sub lvProxy_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lvProxy_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvProxy.DoubleClick
 
         EditProxy()
 

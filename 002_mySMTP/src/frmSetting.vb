@@ -193,7 +193,7 @@ Public Class frmSetting
         Dim oReg_cco As Microsoft.Win32.RegistryKey
 
         oReg = Microsoft.Win32.Registry.CurrentUser
-        oReg_cco = oReg.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+        oReg_cco = oReg.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
         If chkLaunchWithWindows.Checked Then
             oReg_cco.SetValue("mySMTP", System.Reflection.Assembly.GetExecutingAssembly().Location)
         Else
