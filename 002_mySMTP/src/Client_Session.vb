@@ -86,7 +86,6 @@ Public Class Client_Session
             reasons.Add(ex.Message)
             ToRetryQueue(reasons)
         Finally
-            If m_Socket IsNot Nothing Then m_Socket.Close()
             m_Server.RemoveClientSession(m_SessionId, Me)
         End Try
     End Sub
@@ -99,23 +98,25 @@ Public Class Client_Session
         Dim lookup As New DnsLookup
         lookup.DnsServers = DnsServers()
         Dim cache As MXCache = m_Server.MXCache
+        Dim host As String
         SyncLock cache
             If Not cache.Contains(domain) Then
                 Dim records() As String = lookup.getMXRecords(domain)
                 If records.Length = 0 Then Return "No MX record found for " & domain
                 cache.Add(domain, records)
             End If
-        End SyncLock
-        ' Each attempt takes the cache's next host for the domain, so a retry goes to another exchanger.
-        Dim host As String
-        SyncLock cache
+            ' Each attempt takes the cache's next host for the domain, so a retry goes to another exchanger.
             host = cache.GetMXRecord(domain)
         End SyncLock
         m_RemoteHost = host
         RaiseEvent SendBeginEvent(Me, New SendBegin_EventArgs(m_SessionId, host, m_MailFrom, m_MailTo, MailLength))
         Dim ip As String = lookup.getHostAddress(host)
-        Dim reason As String = IIf(ip Is Nothing, "Cannot resolve " & host, "")
-        If ip IsNot Nothing Then reason = Talk(ip, Rcpt)
+        Dim reason As String
+        If ip Is Nothing Then
+            reason = "Cannot resolve " & host
+        Else
+            reason = Talk(ip, Rcpt)
+        End If
         If reason <> "" Then
             RaiseEvent SendFailedEvent(Me, New SendFailed_EventArgs(m_SessionId, host, m_MailFrom, m_MailTo, MailLength, reason))
         End If
