@@ -26,7 +26,7 @@ Public Class MXCache
         Dim idx As Integer
         CacheObj.Domain = domain
         CacheObj.MXRecords = MXRecords
-        CacheObj.Idx = 0
+        CacheObj.Idx = -1 ' GetMXRecord steps before it reads, so the first host it hands out is the most preferred
         ' When the cache is full, the entry at position 0 is dropped before appending.
         If cacheList.Count >= CACHELENGTH Then
             Dim ot As MXCACHE_STRU = cacheList(0)
