@@ -42,7 +42,7 @@ Public Class qFILEINFO
                 fi.FailReason.Add(line.Substring(7).Trim)
             ElseIf inHeader AndAlso line.StartsWith("M-Life:") Then
                 fi.LifeBeginPos = pos
-                fi.LifeEndPos = pos + line.TrimEnd.Length
+                fi.LifeEndPos = pos + line.Length
                 fi.Life = Integer.Parse(line.Substring(7).Trim)
             ElseIf Not headerDone OrElse inHeader Then
             ElseIf line = "" Then
