@@ -98,27 +98,30 @@ Public Class Client_Session
         Dim lookup As New DnsLookup
         lookup.DnsServers = DnsServers()
         Dim cache As MXCache = m_Server.MXCache
-        Dim host As String
+        Dim host As String = Nothing
         SyncLock cache
             If Not cache.Contains(domain) Then
                 Dim records() As String = lookup.getMXRecords(domain)
-                If records.Length = 0 Then Return "No MX record found for " & domain
-                cache.Add(domain, records)
+                If records.Length > 0 Then cache.Add(domain, records)
             End If
             ' Each attempt takes the cache's next host for the domain, so a retry goes to another exchanger.
-            host = cache.GetMXRecord(domain)
+            If cache.Contains(domain) Then host = cache.GetMXRecord(domain)
         End SyncLock
-        m_RemoteHost = host
-        RaiseEvent SendBeginEvent(Me, New SendBegin_EventArgs(m_SessionId, host, m_MailFrom, m_MailTo, MailLength))
-        Dim ip As String = lookup.getHostAddress(host)
         Dim reason As String
-        If ip Is Nothing Then
-            reason = "Cannot resolve " & host
+        If host Is Nothing Then
+            reason = "No MX record found for " & domain
         Else
-            reason = Talk(ip, Rcpt)
+            m_RemoteHost = host
+            RaiseEvent SendBeginEvent(Me, New SendBegin_EventArgs(m_SessionId, host, m_MailFrom, m_MailTo, MailLength))
+            Dim ip As String = lookup.getHostAddress(host)
+            If ip Is Nothing Then
+                reason = "Cannot resolve " & host
+            Else
+                reason = Talk(ip, Rcpt)
+            End If
         End If
         If reason <> "" Then
-            RaiseEvent SendFailedEvent(Me, New SendFailed_EventArgs(m_SessionId, host, m_MailFrom, m_MailTo, MailLength, reason))
+            RaiseEvent SendFailedEvent(Me, New SendFailed_EventArgs(m_SessionId, m_RemoteHost, m_MailFrom, m_MailTo, MailLength, reason))
         End If
         Return reason
     End Function
