@@ -35,11 +35,11 @@ Public Class frmProxyEdit
         m_Proxy.IP = txtIP.Text.Trim
         m_Proxy.Port = CInt(Val(txtPort.Text))
         m_OK = True
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_OK = False
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class
