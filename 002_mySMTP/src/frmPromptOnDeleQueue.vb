@@ -1,5 +1,5 @@
 ' Asks the caller's user to confirm deleting queued messages. The caller sets DisplayMsg and
-' PromptOnQueueDelele, shows the form, then reads Answer once a button hides it. Ticking the
+' PromptOnQueueDelele, shows the form, then reads Answer once a button closes it. Ticking the
 ' checkbox writes the opposite value back into the prompt flag. Closing by the title bar leaves
 ' Answer at its previous value.
 Public Class frmPromptOnDeleQueue
@@ -36,7 +36,7 @@ Public Class frmPromptOnDeleQueue
 
     Private Sub btnNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNo.Click
         m_Answer = MsgBoxResult.No
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub chkDoNotAsk_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkDoNotAsk.CheckedChanged
@@ -45,6 +45,6 @@ Public Class frmPromptOnDeleQueue
 
     Private Sub btnYes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnYes.Click
         m_Answer = MsgBoxResult.Yes
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class

@@ -65,8 +65,6 @@ Public Class frmQueueManager
             prompt.PromptOnQueueDelele = appConfig.PromptOnQueueMessagesDelete
             prompt.DisplayMsg = "You are going to delete " & lvMessages.SelectedItems.Count & " messages from " & cboQueue.Text & "."
             prompt.ShowDialog(Me)
-            ' Mono leaves the owner of a modal dialog disabled when the dialog ends by hiding itself.
-            Me.Enabled = True
             appConfig.PromptOnQueueMessagesDelete = prompt.PromptOnQueueDelele
             If prompt.Answer <> MsgBoxResult.Yes Then Exit Sub
         End If
