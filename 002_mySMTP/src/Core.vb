@@ -44,8 +44,8 @@ Public Class Core
     End Function
 
     ''' <summary>
-    ''' Polls until a CRLF appears among the last five bytes held, or until about 30 seconds pass
-    ''' with nothing available. On completion the bytes are returned and badRepaly stays Nothing. On
+    ''' Polls until a CRLF appears among the last five bytes held and the last line is not one that
+    ''' a multi-line reply continues after, or until about 30 seconds pass with nothing available. On completion the bytes are returned and badRepaly stays Nothing. On
     ''' timeout the result is Nothing and badRepaly gets whatever arrived, possibly an empty array.
     ''' Any exception leaves both Nothing.
     ''' </summary>
@@ -79,7 +79,10 @@ Public Class Core
                         ' bufCheck has six slots but only five are filled; the zero sixth byte
                         ' does not affect the CRLF search.
                         Dim tailReply As String = System.Text.Encoding.ASCII.GetString(bufCheck)
-                        If tailReply.IndexOf(vbCrLf) > -1 Then
+                        ' A line with "-" after its code, such as "250-SIZE", is followed by more lines.
+                        Dim lines() As String = System.Text.Encoding.ASCII.GetString(repData.ToArray()).TrimEnd().Split(CChar(vbLf))
+                        Dim lastLine As String = lines(lines.Length - 1).Trim()
+                        If tailReply.IndexOf(vbCrLf) > -1 AndAlso (lastLine.Length < 4 OrElse lastLine(3) <> "-"c) Then
                             complete = True
                             Exit Do
                         End If

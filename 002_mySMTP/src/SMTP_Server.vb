@@ -347,6 +347,7 @@ Public Class SMTP_Server
 				SyncLock RetrytimerState
 					RetrytimerState.counter = 0
 					RetrytimerState.tmr.Change(Timeout.Infinite, 1000)
+					RetrytimerState.tmr.Dispose()
 					RetrytimerState.tmr = Nothing
 					RetrytimerState = Nothing
 				End SyncLock

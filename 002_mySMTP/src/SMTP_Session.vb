@@ -79,7 +79,7 @@ Public Class SMTP_Session
                             Dim smtp_command As String
                             smtp_command = ls_Text.TrimStart()
 
-                            smtp_command = ls_Text.Substring(0, 4)
+                            smtp_command = smtp_command.Substring(0, Math.Min(4, smtp_command.Length))
                             smtp_command = smtp_command.Trim()
                             cmd_done = SwitchCommand(smtp_command, ls_Text)
                             If cmd_done Then
@@ -200,7 +200,7 @@ Public Class SMTP_Session
             Return
         End If
 
-        Dim th As String = SMTP_commandTxt.Substring(SMTP_commandTxt.LastIndexOf(" "))
+        Dim th As String = Core.ParseParam(SMTP_commandTxt).Split(" "c)(0)
         th = th.Trim()
         th = th.ToUpper()
         th = th.Replace(vbCrLf, "")
@@ -212,7 +212,7 @@ Public Class SMTP_Session
             Case "PLAIN"
                 SendData("504 Unrecognized authentication type." & vbCrLf)
             Case "LOGIN"
-
+                Try
                 SendData("334 VXNlcm5hbWU6" & vbCrLf) ' Username:
                 Dim uname As Byte() = Core.ReadReplayFromSocket(m_pClientSocket, mybuffer)
                 If uname.Length > 0 Then
@@ -240,7 +240,10 @@ Public Class SMTP_Session
                     SendData("500 Syntax error, command unrecognized" & vbCrLf)
 
                 End If ' uname
-
+                Catch ex As FormatException
+                SendData("501 Syntax error in parameters or arguments" & vbCrLf)
+                Return
+                End Try
                 If OnLogIn(userName, aword) Then
                     SendData("235 Authentication successful." & vbCrLf)
                 Else
@@ -295,7 +298,7 @@ Public Class SMTP_Session
                 mailTo = message.Substring(startPos, len - startPos)
             Else '  xxxx@xxxx.xxx
                 Dim startPos As Integer = message.IndexOf(":") + 1
-                mailTo = message.Substring(startPos)
+                mailTo = message.Substring(startPos).Trim()
             End If
             If OnValidate_MailTo(mailTo) Then
 
@@ -316,6 +319,10 @@ Public Class SMTP_Session
     End Sub
 
     Private Sub DATA()
+        If m_To.Count = 0 Then
+            SendData("503 Bad sequence of commands" & vbCrLf)
+            Return
+        End If
         Try
 
             SendData("354 Start mail input; end with <CRLF>.<CRLF>" & vbCrLf)
@@ -384,7 +391,7 @@ Public Class SMTP_Session
                     If li_TickCount > 1000 Then
                         SendData("500 Command time-out (SMTP DATA)" & vbCrLf)
                         Core.WriteLog(ErrorFile, "SMTP DATA: TimeOut")
-                        Exit While
+                        Throw New TimeoutException("SMTP DATA: TimeOut")
                     End If
                     li_TickCount += 1
                 End If
@@ -418,7 +425,7 @@ Public Class SMTP_Session
 
 
             For ct As Integer = 1 To m_fs.Length
-
+                If m_fs(ct - 1) Is Nothing Then Continue For
                 m_fs(ct - 1).Close()
                 Dim pathToFile As String = m_fs(ct - 1).Name
                 IO.File.Delete(pathToFile)
@@ -433,7 +440,6 @@ Public Class SMTP_Session
 
         m_To.Clear()
         m_From = ""
-        m_Authenticated = False
         SendData("250 OK" & vbCrLf)
     End Sub
     Private Sub VRFY()

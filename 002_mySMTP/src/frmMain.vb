@@ -275,7 +275,7 @@ Public Class frmMain
 
                 Dim tranferspeed As Double = e.BytesReceived / (((e.TickCount * 100) / (10 ^ 9))) / 1024
 
-                If e.BytesReceived < 1024 Then
+                If e.BytesTotalReceived < 1024 Then
                     newItem.SubItems(4).Text = e.BytesTotalReceived & "Bytes, " & tranferspeed.ToString("#0.00") & "Kb/Sec"
                 Else
                     newItem.SubItems(4).Text = (e.BytesTotalReceived / 1024).ToString("#0.00") & "Kb, " & tranferspeed.ToString("#0.00") & "Kb/Sec"

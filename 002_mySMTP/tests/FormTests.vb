@@ -61,7 +61,11 @@ Public Class FormTests
         Dim base As String = Path.Combine(Path.GetTempPath(), "settings" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(base)
         Dim form As New frmSetting
+        Dim closer As New DialogCloser(Nothing)
         form.SMTPConfig = New SMTPConfig(base)
+        closer.Stop()
+        CollectionAssert.IsEmpty(closer.Seen, "the first run saves its config without an error")
+        Assert.IsTrue(Directory.Exists(form.SMTPConfig.LogPath(True)))
         form.Show()
         Assert.IsFalse(form.btnApply.Enabled)
         form.txtPort.Text = "2525"

@@ -54,6 +54,8 @@ Public Class ReceiveTests
         m_Server.Enabled = True
         Dim smtp As New SmtpTalk(2602)
         StringAssert.StartsWith("502", smtp.Say("BOGUS"))
+        StringAssert.StartsWith("503", smtp.Say("DATA"), "no recipient yet")
+        StringAssert.StartsWith("250", smtp.Say("NOOP"))
         StringAssert.StartsWith("504", smtp.Say("AUTH PLAIN"))
         smtp.Say("AUTH LOGIN")
         smtp.Say(B64("ann"))
@@ -63,6 +65,34 @@ Public Class ReceiveTests
             StringAssert.StartsWith("250", smtp.Say(cmd), cmd)
         Next
         smtp.Say("QUIT")
+        smtp.Close()
+        Assert.AreEqual(0, m_Server.RemoteQueue.Refresh().Length)
+    End Sub
+
+    <Test>
+    Public Sub AnAuthenticatedClientStaysAuthenticatedAfterRset()
+        m_Server = NewServer(2604)
+        AddHandler m_Server.ValidateMailToEvent, Sub(s, e) e.Validated = e.Authenticated
+        m_Server.Enabled = True
+        Dim smtp As New SmtpTalk(2604)
+        smtp.Say("AUTH LOGIN")
+        smtp.Say(B64("ann"))
+        StringAssert.StartsWith("235", smtp.Say(B64("secret")))
+        smtp.Say("RSET")
+        StringAssert.StartsWith("250", smtp.Say("RCPT TO:<bob@alpha.test>"))
+        smtp.Close()
+    End Sub
+
+    <Test>
+    Public Sub AMailCutOffByTheDataTimeOutIsNotQueued()
+        m_Server = NewServer(2605)
+        m_Server.Enabled = True
+        Dim smtp As New SmtpTalk(2605)
+        smtp.Say("MAIL FROM:<ann@sender.test>")
+        smtp.Say("RCPT TO:<bob@alpha.test>")
+        smtp.Say("DATA")
+        StringAssert.StartsWith("500", smtp.Say("Subject: Cut" & vbCrLf & vbCrLf & "Half a"))
+        StringAssert.StartsWith("250", smtp.Say("NOOP"))
         smtp.Close()
         Assert.AreEqual(0, m_Server.RemoteQueue.Refresh().Length)
     End Sub

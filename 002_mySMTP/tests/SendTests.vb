@@ -36,6 +36,26 @@ Public Class SendTests
     End Sub
 
     <Test>
+    Public Sub AMultiLineReplyIsReadWholeWhenItsLinesComeApart()
+        Dim listener As New TcpListener(IPAddress.Loopback, 2613)
+        listener.Start()
+        Dim client As New TcpClient("127.0.0.1", 2613)
+        Dim peer As Socket = listener.AcceptSocket()
+        peer.Send(Encoding.ASCII.GetBytes("220-mx.test ready" & vbCrLf))
+        Dim later As New Thread(Sub()
+                                    Thread.Sleep(300)
+                                    peer.Send(Encoding.ASCII.GetBytes("220 go ahead" & vbCrLf))
+                                End Sub)
+        later.Start()
+        Dim bad() As Byte = Nothing
+        Dim reply() As Byte = Core.ReadReplayFromSocket(client.Client, bad)
+        Assert.AreEqual("220-mx.test ready" & vbCrLf & "220 go ahead" & vbCrLf, Encoding.ASCII.GetString(reply))
+        client.Close()
+        peer.Close()
+        listener.Stop()
+    End Sub
+
+    <Test>
     Public Sub MxHostsComeByPreferenceAndTheCacheHandsOutTheBestFirst()
         Dim lookup As New DnsLookup
         lookup.DnsServers = New String() {DnsServer}

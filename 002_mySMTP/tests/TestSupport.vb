@@ -18,7 +18,7 @@ Public Module TestSupport
         Public Sub New(ByVal Port As Integer)
             m_Client.Connect("127.0.0.1", Port)
             m_Stream = m_Client.GetStream()
-            m_Stream.ReadTimeout = 20000
+            m_Stream.ReadTimeout = 40000   ' above the session's 30 s DATA time-out
             Greeting = ReadReply()
         End Sub
 
