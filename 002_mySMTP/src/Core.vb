@@ -70,14 +70,14 @@ Public Class Core
                     ' Position.
                     repData.Seek(0, System.IO.SeekOrigin.End)
                     repData.Write(buffer, 0, bytesRead)
-                    If repData.Length > 4 Then
+                    If repData.Length > 1 Then
                         ' Get the tail of the reponse
                         Dim bufCheck(5) As Byte
-                        repData.Position = repData.Length - 5
+                        repData.Position = Math.Max(0, repData.Length - 5)
                         repData.Read(bufCheck, 0, 5)
 
-                        ' bufCheck has six slots but only five are filled; the zero sixth byte
-                        ' does not affect the CRLF search.
+                        ' bufCheck has six slots but at most five are filled; the zero bytes left
+                        ' do not affect the CRLF search.
                         Dim tailReply As String = System.Text.Encoding.ASCII.GetString(bufCheck)
                         ' A line with "-" after its code, such as "250-SIZE", is followed by more lines.
                         Dim lines() As String = System.Text.Encoding.ASCII.GetString(repData.ToArray()).TrimEnd().Split(CChar(vbLf))
