@@ -1,4 +1,4 @@
-﻿' Edits an SMTPConfig object handed in through the SMTPConfig property. Load fills the IP and DNS
+' Edits an SMTPConfig object handed in through the SMTPConfig property. Load fills the IP and DNS
 ' lists and copies each setting into the controls, and UseNewSetting parses the controls back into
 ' the same object and into the current user's Windows Run key. OK applies the settings and hides
 ' the form, while Apply also calls SaveConfig and then stays disabled until a change handler
