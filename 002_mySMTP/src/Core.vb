@@ -45,8 +45,9 @@ Public Class Core
 
     ''' <summary>
     ''' Polls until a CRLF appears among the last five bytes held and the last line is not one that
-    ''' a multi-line reply continues after, or until about 30 seconds pass with nothing available. On completion the bytes are returned and badRepaly stays Nothing. On
-    ''' timeout the result is Nothing and badRepaly gets whatever arrived, possibly an empty array.
+    ''' a multi-line reply continues after, or until about 30 seconds pass with nothing available.
+    ''' On completion the bytes are returned and badRepaly stays Nothing. On timeout the result is
+    ''' Nothing and badRepaly gets whatever arrived, possibly an empty array.
     ''' Any exception leaves both Nothing.
     ''' </summary>
     Public Shared Function ReadReplayFromSocket(ByVal socket As System.Net.Sockets.Socket, ByRef badRepaly As Byte()) As Byte()
