@@ -194,7 +194,7 @@ Public Class Client_Session
             Log("S", Cmd)
         End If
         Dim bad() As Byte = Nothing
-        Dim data() As Byte = ReadReplayFromSocket(m_Socket, bad)
+        Dim data() As Byte = ReadReplyFromSocket(m_Socket, bad)
         If data Is Nothing Then Return "No reply from " & m_RemoteHost
         Dim reply As String = Encoding.ASCII.GetString(data).TrimEnd()
         Log("R", reply)

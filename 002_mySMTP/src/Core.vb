@@ -46,13 +46,13 @@ Public Class Core
     ''' <summary>
     ''' Polls until a CRLF appears among the last five bytes held and the last line is not one that
     ''' a multi-line reply continues after, or until about 30 seconds pass with nothing available.
-    ''' On completion the bytes are returned and badRepaly stays Nothing. On timeout the result is
-    ''' Nothing and badRepaly gets whatever arrived, possibly an empty array.
+    ''' On completion the bytes are returned and badReply stays Nothing. On timeout the result is
+    ''' Nothing and badReply gets whatever arrived, possibly an empty array.
     ''' Any exception leaves both Nothing.
     ''' </summary>
-    Public Shared Function ReadReplayFromSocket(ByVal socket As System.Net.Sockets.Socket, ByRef badRepaly As Byte()) As Byte()
+    Public Shared Function ReadReplyFromSocket(ByVal socket As System.Net.Sockets.Socket, ByRef badReply As Byte()) As Byte()
         Dim replyReceived As Byte() = Nothing
-        badRepaly = Nothing
+        badReply = Nothing
         Try
 
             Dim repData As System.IO.MemoryStream = New System.IO.MemoryStream
@@ -102,7 +102,7 @@ Public Class Core
             If complete = True Then
                 replyReceived = repData.ToArray
             Else
-                badRepaly = repData.ToArray
+                badReply = repData.ToArray
             End If
             repData.Close()
         Catch ex As Exception

@@ -70,7 +70,7 @@ Public Class SMTP_Session
 
                     ' We have valid data, server must reset data timeout
                     If m_pClientSocket.Available > 0 Then
-                        Dim data As Byte() = Core.ReadReplayFromSocket(m_pClientSocket, mybuffer)
+                        Dim data As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, mybuffer)
                         If data.Length > 0 Then
 
                             ls_Text = System.Text.Encoding.ASCII.GetString(data)
@@ -214,7 +214,7 @@ Public Class SMTP_Session
             Case "LOGIN"
                 Try
                 SendData("334 VXNlcm5hbWU6" & vbCrLf) ' Username:
-                Dim uname As Byte() = Core.ReadReplayFromSocket(m_pClientSocket, mybuffer)
+                Dim uname As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, mybuffer)
                 If uname.Length > 0 Then
 
                     userName = System.Text.Encoding.ASCII.GetString(Convert.FromBase64String(System.Text.Encoding.ASCII.GetString(uname)))
@@ -224,7 +224,7 @@ Public Class SMTP_Session
                     End If
 
                     SendData("334 UGFzc3dvcmQ6" & vbCrLf) ' Password:
-                    Dim pword As Byte() = Core.ReadReplayFromSocket(m_pClientSocket, mybuffer)
+                    Dim pword As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, mybuffer)
                     If pword.Length > 0 Then
                         aword = System.Text.Encoding.ASCII.GetString(Convert.FromBase64String(System.Text.Encoding.ASCII.GetString(pword)))
                         If m_LogCmds Then

@@ -48,7 +48,7 @@ Public Class SendTests
                                 End Sub)
         later.Start()
         Dim bad() As Byte = Nothing
-        Dim reply() As Byte = Core.ReadReplayFromSocket(client.Client, bad)
+        Dim reply() As Byte = Core.ReadReplyFromSocket(client.Client, bad)
         Assert.AreEqual("220-mx.test ready" & vbCrLf & "220 go ahead" & vbCrLf, Encoding.ASCII.GetString(reply))
         client.Close()
         peer.Close()
