@@ -56,7 +56,7 @@ Public Class SMTP_Session
 #Region "Public Method(s)"
 
     Public Sub StartProcessing()
-        Dim mybuffer As Byte()
+        Dim badReply As Byte()
 
         Try
             If OnValidate_IpAddress(m_ConnectedIp) Then
@@ -70,7 +70,7 @@ Public Class SMTP_Session
 
                     ' We have valid data, server must reset data timeout
                     If m_pClientSocket.Available > 0 Then
-                        Dim data As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, mybuffer)
+                        Dim data As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, badReply)
                         If data.Length > 0 Then
 
                             ls_Text = System.Text.Encoding.ASCII.GetString(data)
@@ -87,8 +87,8 @@ Public Class SMTP_Session
                             End If
                         Else
 
-                            If mybuffer.Length > 0 Then
-                                Dim checkout As String = System.Text.Encoding.ASCII.GetString(mybuffer)
+                            If badReply.Length > 0 Then
+                                Dim checkout As String = System.Text.Encoding.ASCII.GetString(badReply)
                                 If checkout.IndexOf("QUIT") = -1 Then
                                     SendData("500 Syntax error, command unrecognized" & vbCrLf)
                                     Core.WriteLog(ErrorFile, "SMTP StartProcessing:500 Syntax error, command unrecognized")
@@ -200,21 +200,21 @@ Public Class SMTP_Session
             Return
         End If
 
-        Dim th As String = Core.ParseParam(SMTP_commandTxt).Split(" "c)(0)
-        th = th.Trim()
-        th = th.ToUpper()
-        th = th.Replace(vbCrLf, "")
+        Dim mechanism As String = Core.ParseParam(SMTP_commandTxt).Split(" "c)(0)
+        mechanism = mechanism.Trim()
+        mechanism = mechanism.ToUpper()
+        mechanism = mechanism.Replace(vbCrLf, "")
         Dim userName As String = ""
-        Dim aword As String = ""
+        Dim password As String = ""
 
-        Dim mybuffer As Byte()
-        Select Case th
+        Dim badReply As Byte()
+        Select Case mechanism
             Case "PLAIN"
                 SendData("504 Unrecognized authentication type." & vbCrLf)
             Case "LOGIN"
                 Try
                 SendData("334 VXNlcm5hbWU6" & vbCrLf) ' Username:
-                Dim uname As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, mybuffer)
+                Dim uname As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, badReply)
                 If uname.Length > 0 Then
 
                     userName = System.Text.Encoding.ASCII.GetString(Convert.FromBase64String(System.Text.Encoding.ASCII.GetString(uname)))
@@ -224,9 +224,9 @@ Public Class SMTP_Session
                     End If
 
                     SendData("334 UGFzc3dvcmQ6" & vbCrLf) ' Password:
-                    Dim pword As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, mybuffer)
+                    Dim pword As Byte() = Core.ReadReplyFromSocket(m_pClientSocket, badReply)
                     If pword.Length > 0 Then
-                        aword = System.Text.Encoding.ASCII.GetString(Convert.FromBase64String(System.Text.Encoding.ASCII.GetString(pword)))
+                        password = System.Text.Encoding.ASCII.GetString(Convert.FromBase64String(System.Text.Encoding.ASCII.GetString(pword)))
                         If m_LogCmds Then
                             Dim cmdtext As String = "********<CRLF>"
                             Core.WriteLog(m_pSMTP_Server.Config.Server_Config.LogFile, SessionID, m_ConnectedIp, "C", cmdtext)
@@ -244,7 +244,7 @@ Public Class SMTP_Session
                 SendData("501 Syntax error in parameters or arguments" & vbCrLf)
                 Return
                 End Try
-                If OnLogIn(userName, aword) Then
+                If OnLogIn(userName, password) Then
                     SendData("235 Authentication successful." & vbCrLf)
                 Else
                     SendData("535 Authentication failed" & vbCrLf)
@@ -335,13 +335,13 @@ Public Class SMTP_Session
                 Dim nowDateTime = Now
                 m_LocalFile = nowDateTime.Month.ToString("00") & nowDateTime.Day.ToString("00") & nowDateTime.Year.ToString("0000") & _
                 nowDateTime.Hour.ToString("00") & nowDateTime.Minute.ToString("00") & nowDateTime.Ticks.ToString() & ".inmsg"
-                While System.IO.File.Exists(m_pSMTP_Server.Config(True) + "\" + m_LocalFile)
+                While System.IO.File.Exists(m_pSMTP_Server.Config.RemoteQueue(True) + "\" + m_LocalFile)
                     System.Threading.Thread.Sleep(1)
                     nowDateTime = Now
                     m_LocalFile = nowDateTime.Month.ToString("00") & nowDateTime.Day.ToString("00") & nowDateTime.Year.ToString("0000") & _
                     nowDateTime.Hour.ToString("00") & nowDateTime.Minute.ToString("00") & nowDateTime.Ticks.ToString() & ".inmsg"
                 End While
-                m_fs(ct) = New FileStream(m_pSMTP_Server.Config(True) + "\" + m_LocalFile, FileMode.Create)
+                m_fs(ct) = New FileStream(m_pSMTP_Server.Config.RemoteQueue(True) + "\" + m_LocalFile, FileMode.Create)
 
                 Dim fsW As New StreamWriter(m_fs(ct))
                 fsW.WriteLine("[HEADER]")
@@ -358,19 +358,19 @@ Public Class SMTP_Session
             Dim li_TickCount As Integer = 0
             While True
                 If m_pClientSocket.Available > 0 Then
-                    Dim reciveLen As Integer
+                    Dim receivedLength As Integer
                     Dim tmp_buff As Byte() = New Byte(m_pClientSocket.Available) {}
-                    reciveLen = m_pClientSocket.Receive(tmp_buff)
+                    receivedLength = m_pClientSocket.Receive(tmp_buff)
                     Dim file As FileStream
 
                     For ct As Integer = 1 To m_fs.Length
                         file = m_fs(ct - 1)
                         file.Seek(0, SeekOrigin.[End])
-                        file.Write(tmp_buff, 0, reciveLen)
+                        file.Write(tmp_buff, 0, receivedLength)
                     Next
 
 
-                    Me.OnMailProgress(reciveLen)
+                    Me.OnMailProgress(receivedLength)
 
                     If file.Length > 6 Then
                         Dim data As Byte() = New Byte(8 - 1) {}
@@ -469,8 +469,8 @@ Public Class SMTP_Session
 
     Private Sub SendData(data As String)
         Try
-            Dim sendBuffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data.ToCharArray())
-            Dim lenSent As Integer = m_pClientSocket.Send(sendBuffer, sendBuffer.Length, SocketFlags.None)
+            Dim sendBuffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
+            m_pClientSocket.Send(sendBuffer, sendBuffer.Length, SocketFlags.None)
             If m_LogCmds Then
                 data = data.Replace(vbCrLf, "<CRLF>")
                 Core.WriteLog(m_pSMTP_Server.Config.Server_Config.LogFile, SessionID, m_ConnectedIp, "S", data)
@@ -594,7 +594,7 @@ Public Class SMTP_Session
     ''' </summary>
     ''' <param name="toRecipient">Recipient value.</param>
     ''' <returns>Returns "True" if RCPT TO: is valid, otherwise "False".</returns>
-    Protected Overridable Function OnValidate_MailTo(toRecipient As String) As String
+    Protected Overridable Function OnValidate_MailTo(toRecipient As String) As Boolean
         Dim v = New ValidateMailTo_EventArgs(m_SessionID, m_ConnectedIp, toRecipient, m_Authenticated)
         RaiseEvent ValidateMailToEvent(Me, v)
 
@@ -626,14 +626,14 @@ Public Class SMTP_Session
 
         Dim now = DateTime.Now
         Dim ticksNow = now.Ticks
-        Dim inteval = ticksNow - m_TickCount
+        Dim interval = ticksNow - m_TickCount
 
         m_TickCount = ticksNow
 
         Dim to_ As String() = New String(m_To.Count - 1) {}
         m_To.CopyTo(to_)
 
-        Dim e = New MailProgress_EventArgs(m_SessionID, m_ConnectedIp, m_From, to_, BytesRcv, m_BytesTotalRcv, inteval)
+        Dim e = New MailProgress_EventArgs(m_SessionID, m_ConnectedIp, m_From, to_, BytesRcv, m_BytesTotalRcv, interval)
         RaiseEvent MailProgressEvent(Me, e)
     End Sub
 
