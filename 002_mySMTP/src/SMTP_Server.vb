@@ -164,7 +164,7 @@ Public Class SMTP_Server
 		End Get
 	End Property
 
-	Private m_OutboaudCount As Integer
+	Private m_OutboundCount As Integer
 	Public ReadOnly Property OutboundCount() As Integer
 		Get
 			If Not m_SendSessionTable Is Nothing Then
@@ -213,7 +213,7 @@ Public Class SMTP_Server
 			SyncLock m_SendSessionTable
 				count += m_SendSessionTable.Count
 			End SyncLock
-			Return IIf(count > 0, True, False)
+			Return count > 0
 		End Get
 	End Property
 
@@ -443,11 +443,11 @@ Public Class SMTP_Server
 			' An interrupt ends the accept thread by aborting it.
 			System.Threading.Thread.CurrentThread.Abort()
 		Catch sock_ex As SocketException
-			' SocketException codes 10004 and 10038 end the loop without logging; any other
+			' An interrupted call or a closed socket ends the loop without logging; any other
 			' socket error is logged. In every case the accept thread then exits.
 			Select Case sock_ex.ErrorCode
-				Case 10004
-				Case 10038
+				Case SocketError.Interrupted
+				Case SocketError.NotSocket
 				Case Else
 					WriteLog(Config.ErrorLog(True), sock_ex)
 			End Select
@@ -462,7 +462,7 @@ Public Class SMTP_Server
 		' started state.
 		Dim files() As String = m_RemoteQueue.Refresh(False)
 		While files.Length > 0
-			For Each fily As String In files
+			For Each fileName As String In files
 				' Waits in 100 ms steps until fewer than Client_Config.MaxThreads send
 				' sessions exist; with MaxThreads 5 and 5 sessions running it sleeps until one
 				' removes itself.
@@ -474,8 +474,8 @@ Public Class SMTP_Server
 				Try
 					' The file is renamed to .inp before its session is created, and the
 					' session receives the new path.
-					Dim newf As String = Path.GetFileNameWithoutExtension(fily) + ".inp"
-					File.Move(Path.Combine(m_Config.RemoteQueue(True), fily), Path.Combine(m_Config.RemoteQueue(True), newf))
+					Dim newf As String = Path.GetFileNameWithoutExtension(fileName) + ".inp"
+					File.Move(Path.Combine(m_Config.RemoteQueue(True), fileName), Path.Combine(m_Config.RemoteQueue(True), newf))
 					Dim tSess As New Client_Session(Me, Path.Combine(m_Config.RemoteQueue(True), newf))
 					Dim cs As New ThreadStart(AddressOf tSess.StartProcessing)
 
@@ -483,7 +483,7 @@ Public Class SMTP_Server
 					tSess.SessionThread = myThread
 					' The send session ID is the file's base name; a duplicate makes
 					' Hashtable.Add throw ArgumentException, which is rethrown below.
-					Dim sid As String = Path.GetFileNameWithoutExtension(fily)
+					Dim sid As String = Path.GetFileNameWithoutExtension(fileName)
 					AddHandler tSess.SendBeginEvent, AddressOf onSendBegin
 					AddHandler tSess.SendEndEvent, AddressOf onSendEnd
 					AddHandler tSess.SendProgressEvent, AddressOf onSendProgress
