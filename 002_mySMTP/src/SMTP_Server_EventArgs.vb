@@ -85,7 +85,7 @@ Public Class ValidateMailTo_EventArgs
     Private m_MailTo As String = ""
     Private m_Authenticated As Boolean = False
     Private m_Validated As Boolean = True
-    Private m_LocalReceptient As Boolean = True
+    Private m_LocalRecipient As Boolean = True
 
     Private m_SessionId As String
     ''' <summary>
@@ -127,12 +127,12 @@ Public Class ValidateMailTo_EventArgs
         End Set
     End Property
 
-    Public Property LocalReceptient() As Boolean
+    Public Property LocalRecipient() As Boolean
         Get
-            Return m_LocalReceptient
+            Return m_LocalRecipient
         End Get
         Set(value As Boolean)
-            m_LocalReceptient = value
+            m_LocalRecipient = value
         End Set
     End Property
 

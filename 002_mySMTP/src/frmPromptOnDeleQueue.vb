@@ -1,11 +1,11 @@
 ' Asks the caller's user to confirm deleting queued messages. The caller sets DisplayMsg and
-' PromptOnQueueDelele, shows the form, then reads Answer once a button closes it. Ticking the
+' PromptOnQueueDelete, shows the form, then reads Answer once a button closes it. Ticking the
 ' checkbox writes the opposite value back into the prompt flag. Closing by the title bar leaves
 ' Answer at its previous value.
 Public Class frmPromptOnDeleQueue
 
     Private m_PromptOnQueueDelete As Boolean
-    Public Property PromptOnQueueDelele() As Boolean
+    Public Property PromptOnQueueDelete() As Boolean
         Get
             Return m_PromptOnQueueDelete
         End Get
@@ -40,7 +40,7 @@ Public Class frmPromptOnDeleQueue
     End Sub
 
     Private Sub chkDoNotAsk_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkDoNotAsk.CheckedChanged
-        Me.PromptOnQueueDelele = Not chkDoNotAsk.Checked
+        Me.PromptOnQueueDelete = Not chkDoNotAsk.Checked
     End Sub
 
     Private Sub btnYes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnYes.Click

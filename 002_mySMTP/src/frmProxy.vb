@@ -128,7 +128,7 @@ Public Class frmProxy
 
     End Sub
 
-    Private Sub Addproxy()
+    Private Sub AddProxy()
 
         Dim form As frmProxyEdit
         Dim proxy As Proxy = New Proxy
@@ -183,7 +183,7 @@ Public Class frmProxy
         ElseIf e.Button Is tbbtnEdit Then
             EditProxy()
         ElseIf e.Button Is tbbtnAdd Then
-            Addproxy()
+            AddProxy()
         ElseIf e.Button Is tbbtnDele Then
             DeleProxy()
         End If

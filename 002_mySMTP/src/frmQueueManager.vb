@@ -62,10 +62,10 @@ Public Class frmQueueManager
         Dim appConfig As Application_Config = m_Server.Config.Application_Config
         If appConfig.PromptOnQueueMessagesDelete Then
             Dim prompt As New frmPromptOnDeleQueue
-            prompt.PromptOnQueueDelele = appConfig.PromptOnQueueMessagesDelete
+            prompt.PromptOnQueueDelete = appConfig.PromptOnQueueMessagesDelete
             prompt.DisplayMsg = "You are going to delete " & lvMessages.SelectedItems.Count & " messages from " & cboQueue.Text & "."
             prompt.ShowDialog(Me)
-            appConfig.PromptOnQueueMessagesDelete = prompt.PromptOnQueueDelele
+            appConfig.PromptOnQueueMessagesDelete = prompt.PromptOnQueueDelete
             If prompt.Answer <> MsgBoxResult.Yes Then Exit Sub
         End If
         Dim q As Queue = CurrentQueue()

@@ -36,7 +36,7 @@ Public Class ProxyTests
                                                  edit.txtPort.Text = "8080"
                                                  edit.btnOK.PerformClick()
                                              End Sub)
-        CallPrivate(form, "Addproxy")
+        CallPrivate(form, "AddProxy")
         ' Edit the first row the same way.
         form.lvProxy.Items(0).Selected = True
         CallPrivate(form, "EditProxy")
