@@ -47,7 +47,7 @@ Public Class SMTPClient_Config
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    ''' <remarks>For SMTPClient, there is only one entire LogFile which holds commands sent to all connectedssssssss remote SMTPServers.
+    ''' <remarks>For SMTPClient, there is only one entire LogFile which holds commands sent to all connected remote SMTPServers.
     '''                However, for SMTPServer, each SMTPSession keeps its own LogFile.</remarks>
     Public ReadOnly Property LogFile() As String
         Get

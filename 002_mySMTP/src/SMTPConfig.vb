@@ -215,7 +215,7 @@ Public Class SMTPConfig
             Me.m_DNS = selected.InnerText.Trim
         End If
 
-        Me.m_AutoDNS = IIf(Me.m_DNS.ToUpper = "AUTO", True, False)
+        Me.m_AutoDNS = Me.m_DNS.ToUpper = "AUTO"
 
         'For SMTPServer
         selected = m_doc.SelectSingleNode("Config/SMTPServer/MaxThreads")

@@ -87,7 +87,7 @@ Public Class frmMain
         Try
             If SMTP_Svr.Busy = True Then
                 Dim Result As Microsoft.VisualBasic.MsgBoxResult = MsgBox("mySMTP is busy now, stop it will cancel all inbound and outbound sessions." + ControlChars.NewLine + "Do you like to continue?", MsgBoxStyle.OKCancel + MsgBoxStyle.Critical + MsgBoxStyle.Question, "Continue?")
-                If Result = 2 Then Exit Sub
+                If Result = MsgBoxResult.Cancel Then Exit Sub
             End If
 
             mnuServer_Start.Checked = False
@@ -273,12 +273,12 @@ Public Class frmMain
                     sbpInbound.Text = "Inbound : " & SMTP_Svr.InboundCount & " / " & SMTP_Svr.Config.Server_Config.MaxThreads & " (Max)"
                 End If
 
-                Dim tranferspeed As Double = e.BytesReceived / (((e.TickCount * 100) / (10 ^ 9))) / 1024
+                Dim transferSpeed As Double = e.BytesReceived / (((e.TickCount * 100) / (10 ^ 9))) / 1024
 
                 If e.BytesTotalReceived < 1024 Then
-                    newItem.SubItems(4).Text = e.BytesTotalReceived & "Bytes, " & tranferspeed.ToString("#0.00") & "Kb/Sec"
+                    newItem.SubItems(4).Text = e.BytesTotalReceived & "Bytes, " & transferSpeed.ToString("#0.00") & "Kb/Sec"
                 Else
-                    newItem.SubItems(4).Text = (e.BytesTotalReceived / 1024).ToString("#0.00") & "Kb, " & tranferspeed.ToString("#0.00") & "Kb/Sec"
+                    newItem.SubItems(4).Text = (e.BytesTotalReceived / 1024).ToString("#0.00") & "Kb, " & transferSpeed.ToString("#0.00") & "Kb/Sec"
                 End If
             End If
         Catch ex As Exception
@@ -382,11 +382,11 @@ Public Class frmMain
                     sbpOutbound.Text = "Outbound : " & SMTP_Svr.OutboundCount & " / " & SMTP_Svr.Config.Client_Config.MaxThreads & " (Max)"
                 End If
 
-                Dim tranferspeed As Double = e.BytesTotalSent / (((e.TotalTickCount * 100) / (10 ^ 9))) / 1024
+                Dim transferSpeed As Double = e.BytesTotalSent / (((e.TotalTickCount * 100) / (10 ^ 9))) / 1024
                 If e.BytesTotalSent < 1024 Then
-                    newItem.SubItems(4).Text = (e.BytesTotalSent / e.MailLength * 100).ToString("#0") & "%, " & e.BytesTotalSent & " Bytes, " & tranferspeed.ToString("#0.00") & " Kb/Sec"
+                    newItem.SubItems(4).Text = (e.BytesTotalSent / e.MailLength * 100).ToString("#0") & "%, " & e.BytesTotalSent & " Bytes, " & transferSpeed.ToString("#0.00") & " Kb/Sec"
                 Else
-                    newItem.SubItems(4).Text = (e.BytesTotalSent / e.MailLength * 100).ToString("#0") & "%, " & (e.BytesTotalSent / 1024).ToString("#0.00") & " Kb, " & tranferspeed.ToString("#0.00") & " Kb/Sec"
+                    newItem.SubItems(4).Text = (e.BytesTotalSent / e.MailLength * 100).ToString("#0") & "%, " & (e.BytesTotalSent / 1024).ToString("#0.00") & " Kb, " & transferSpeed.ToString("#0.00") & " Kb/Sec"
                 End If
             End If
         Catch
@@ -426,10 +426,10 @@ Public Class frmMain
 
     Private Delegate Sub dlg_ConfigMessage(ByVal sender As Object, ByVal Msg As String)
     Private Sub SMTP_Svr_ConfigMessageEvent(ByVal sender As Object, ByVal Msg As String) Handles SMTP_Svr.ConfigMessageEvent
-        Me.BeginInvoke(New dlg_ConfigMessage(AddressOf ConfigMessagehandler), New Object() {sender, Msg})
+        Me.BeginInvoke(New dlg_ConfigMessage(AddressOf ConfigMessageHandler), New Object() {sender, Msg})
     End Sub
 
-    Private Sub ConfigMessagehandler(ByVal sender As Object, ByVal Msg As String)
+    Private Sub ConfigMessageHandler(ByVal sender As Object, ByVal Msg As String)
         sbpDNS.Text = "DNS Server: " & Msg
     End Sub
 

@@ -184,7 +184,7 @@ Public Class frmSetting
         m_Config.DNS = cboDNS.Text.ToUpper.Trim
         ' DNS is upper-cased and trimmed above, so typing " auto " stores AUTO and sets AutoDNS to
         ' True.
-        m_Config.AutoDNS = IIf(m_Config.DNS = "AUTO", True, False)
+        m_Config.AutoDNS = m_Config.DNS = "AUTO"
         m_Config.Application_Config.RunMinimized = chkRunMinimized.Checked
         m_Config.Application_Config.LaunchWithWindows = chkLaunchWithWindows.Checked
 
