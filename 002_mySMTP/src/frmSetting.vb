@@ -1,6 +1,6 @@
 ' Edits an SMTPConfig object handed in through the SMTPConfig property. Load fills the IP and DNS
 ' lists and copies each setting into the controls, and UseNewSetting parses the controls back into
-' the same object and into the current user's Windows Run key. OK applies the settings and hides
+' the same object and into the current user's Windows Run key. OK applies the settings and closes
 ' the form, while Apply also calls SaveConfig and then stays disabled until a change handler
 ' enables it. DNS verification runs an MX lookup on a worker thread while the UI thread waits in a
 ' DoEvents loop on a shared flag, and a timer hides the result afterwards.
@@ -166,10 +166,10 @@ Public Class frmSetting
     End Sub
 
     ''' <summary>
-    ''' Hides without calling UseNewSetting, so m_Config keeps its values.
+    ''' Closes without calling UseNewSetting, so m_Config keeps its values.
     ''' </summary>
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ''' <summary>
@@ -231,7 +231,7 @@ Public Class frmSetting
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         UseNewSetting()
         m_Config.SaveConfig()
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click

@@ -83,6 +83,19 @@ Public Class FormTests
         form.btnOK.PerformClick()
         Assert.AreEqual(3, New SMTPConfig(base).Server_Config.MaxThreads)
         form.Close()
+
+        ' From the main window on a first run (the licence dialog first): after OK the main window is usable.
+        Registry.CurrentUser.DeleteSubKeyTree(LicenseKey, False)
+        closer = New DialogCloser(Sub(f)
+                                      Dim dlg As frmLicense = TryCast(f, frmLicense)
+                                      If dlg IsNot Nothing Then dlg.txtUsername.Text = "ann" : dlg.btnOK.PerformClick() Else CType(f, frmSetting).btnOK.PerformClick()
+                                  End Sub)
+        Dim main As frmMain = ShowMain()
+        CallPrivate(main, "mnuSetup_Click", main, EventArgs.Empty)
+        closer.Stop()
+        Assert.AreEqual(2, closer.Seen.Count)
+        Assert.IsTrue(main.Enabled)
+        main.Close()
     End Sub
 
     Private Function ShowMain() As frmMain
